@@ -1,5 +1,5 @@
 ' Stand-in for DevExpress XtraReports, which is commercial and served by no registry here. It
-' holds only the members that src/ and the example use: no layout, fonts, paging or export.
+' holds only the members that src/ and the example use: no layout, fonts or paging.
 
 Namespace DevExpress.XtraPrinting.Drawing
     Public Enum DirectionMode
@@ -27,6 +27,15 @@ Namespace DevExpress.XtraReports.UI
     Public Class XRControl
         Public Property Text As String = ""
         Public ReadOnly Property DataBindings As New XRBindingCollection
+
+        ' The text of this control for one row: the bound column ("Products.SNo" reads SNo),
+        ' or the control's own text when it has no Text binding.
+        Public Function TextFor(ByVal Row As DataRow) As String
+            For Each Binding As XRBinding In DataBindings
+                If Binding.PropertyName = "Text" Then Return Row(Binding.DataMember.Split("."c).Last()).ToString()
+            Next
+            Return Text
+        End Function
     End Class
 
     Public Class XRLabel
@@ -66,5 +75,25 @@ Namespace DevExpress.XtraReports.UI
     Public Class XtraReport
         Public ReadOnly Property Watermark As New XRWatermark
         Public ReadOnly Property Bands As New List(Of Band)
+
+        ' Writes the watermark, then each band's controls one per line; a detail report band
+        ' gives one tab-separated line per row of its DataSource's DataMember table.
+        Public Sub ExportToText(ByVal path As String)
+            Dim Output As New StringBuilder
+            If Watermark.Text <> "" Then Output.AppendLine(Watermark.Text)
+            For Each Band As Band In Bands
+                Dim Detail As DetailReportBand = TryCast(Band, DetailReportBand)
+                If Detail Is Nothing Then
+                    For Each Control As XRControl In Band.Controls
+                        Output.AppendLine(Control.Text)
+                    Next
+                Else
+                    For Each Row As DataRow In CType(Detail.DataSource, DataSet).Tables(Detail.DataMember).Rows
+                        Output.AppendLine(String.Join(vbTab, Detail.Controls.Select(Function(Control) Control.TextFor(Row))))
+                    Next
+                End If
+            Next
+            File.WriteAllText(path, Output.ToString())
+        End Sub
     End Class
 End Namespace
