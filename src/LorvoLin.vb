@@ -210,15 +210,11 @@ Public Class LorvoLin
                     sbStrAdd11.Append(xmlStoreNode.Attributes("Address3").Value)
                 End If
 
-                If xmlStoreNode.Attributes("LandLine").Value <> "" Then
-                    sbStrAdd1.Append("Phone : " & xmlStoreNode.Attributes("LandLine").Value)
-                End If
-
                 ' A pincode of "0" counts as missing here, just like an empty one, so only the
                 ' city is printed, followed by a comma.
                 If xmlStoreNode.Attributes("CityName").Value <> "" And (xmlStoreNode.Attributes("Pincode").Value <> "" And xmlStoreNode.Attributes("Pincode").Value <> "0") Then
                     sbStrAdd1.Append(xmlStoreNode.Attributes("CityName").Value & " - " & xmlStoreNode.Attributes("Pincode").Value & vbNewLine)
-                    sbStrAdd11.Append(xmlStoreNode.Attributes("CityName").Value & " - " & xmlStoreNode.Attributes("Pincode").Value & vbNewLine)
+                    sbStrAdd11.Append(xmlStoreNode.Attributes("CityName").Value & " - " & xmlStoreNode.Attributes("Pincode").Value & ",")
                 Else
                     If xmlStoreNode.Attributes("CityName").Value <> "" And (xmlStoreNode.Attributes("Pincode").Value = "" Or xmlStoreNode.Attributes("Pincode").Value = "0") Then
                         sbStrAdd1.Append(xmlStoreNode.Attributes("CityName").Value & "," & vbNewLine)
@@ -297,10 +293,6 @@ Public Class LorvoLin
 
                 If xmlSupplierNode.Attributes("SPAddress3").Value <> "" Then
                     sbToSupp.Append(xmlSupplierNode.Attributes("SPAddress3").Value & "," & vbNewLine)
-                End If
-
-                If xmlSupplierNode.Attributes("SPLandLine").Value <> "" Then
-                    sbToSupp.Append(xmlSupplierNode.Attributes("SPLandLine").Value)
                 End If
 
                 ' For the supplier, only an empty pincode counts as missing. A value of "0" is

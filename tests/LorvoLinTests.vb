@@ -23,8 +23,8 @@ Public Class LorvoLinTests
         Exec("DELETE FROM Suppliers WHERE SupplierCode = $1", "S" & StoreCode)
         Exec("DELETE FROM Setup")
         Exec("INSERT INTO Setup VALUES ($1)", "Lorvo Retail")
-        Exec("INSERT INTO Stores (StoreCode, StoreName, Address1, CityName, Pincode, Mobile, TINNumber) VALUES ($1, $2, $3, $4, $5, $6, $7)",
-             StoreCode, "T. Nagar", "12 Main Road", "Chennai", "600017", "98400", "TIN1")
+        Exec("INSERT INTO Stores (StoreCode, StoreName, Address1, CityName, Pincode, LandLine, Mobile, TINNumber) VALUES ($1, $2, $3, $4, $5, $6, $7, $8)",
+             StoreCode, "T. Nagar", "12 Main Road", "Chennai", "600017", "044", "98400", "TIN1")
         Exec("INSERT INTO Suppliers (SupplierCode, SupplierName, Address1, CityName, PinCode, LandLine, POValidityDays, PODLeadTime) VALUES ($1, $2, $3, $4, $5, $6, $7, $8)",
              "S" & StoreCode, "Ravi Traders", "4 Mill Street", "Madurai", "625001", "0452", 30, 7)
         Exec("INSERT INTO Products (ProductCode, EANCode, ProductName, UnitDescription) VALUES ($1, $2, $3, $4), ($5, $6, $7, $8) ON CONFLICT DO NOTHING",
@@ -50,8 +50,8 @@ Public Class LorvoLinTests
         AddPurchaseOrder(901, False)
         Dim Report As RPO4LorvoLin = Print(901, 15, False)
 
-        Assert.Equal("Lorvo Retail," & vbCrLf & "12 Main Road," & vbCrLf & "Chennai - 600017" & vbCrLf & "Phone No : 98400" & vbCrLf, Report.CellStoreAdd.Text)
-        Assert.Equal("Ravi Traders, " & vbCrLf & "4 Mill Street," & vbCrLf & "0452Madurai- 625001" & vbCrLf & " Phone No : 0452" & vbCrLf, Report.XrCellToSuppAddress.Text)
+        Assert.Equal("Lorvo Retail," & vbCrLf & "12 Main Road," & vbCrLf & "Chennai - 600017" & vbCrLf & "Phone No : 044" & vbCrLf, Report.CellStoreAdd.Text)
+        Assert.Equal("Ravi Traders, " & vbCrLf & "4 Mill Street," & vbCrLf & "Madurai- 625001" & vbCrLf & " Phone No : 0452" & vbCrLf, Report.XrCellToSuppAddress.Text)
         Assert.Equal("T. Nagar/A15", Report.CellPONumber.Text)
         Assert.Equal("01/12/2026", Report.CellPoDate.Text)
         Assert.Equal("08/12/2026", Report.CellDeliveryDate.Text)
