@@ -58,14 +58,14 @@ Public Class LorvoLin
 
         Dim dsPOInfo, dsPODetails As DataSet
 
-        ' sbStrAdd1 builds the multi-line store address for CellStoreAdd. sbStrAdd11 builds
-        ' the same parts on one line for lblStoreAddress.
-        Dim sbStrAdd1 As StringBuilder = New StringBuilder
-        Dim sbStrAdd11 As StringBuilder = New StringBuilder
+        ' sbStoreAddress builds the multi-line store address for CellStoreAdd.
+        ' sbStoreAddressLine builds the same parts on one line for lblStoreAddress.
+        Dim sbStoreAddress As StringBuilder = New StringBuilder
+        Dim sbStoreAddressLine As StringBuilder = New StringBuilder
         ' This collects the supplier block shown in XrCellToSuppAddress.
         Dim sbToSupp As StringBuilder = New StringBuilder
         Dim ListOfParameter As Hashtable
-        Dim RowCount, ReminRows As Integer
+        Dim RowCount, RemainingRows As Integer
         Dim PODate, PONoSeriesNo, PoValidityDate As String
         Try
 
@@ -73,7 +73,7 @@ Public Class LorvoLin
             Dim xmlStoreDoc, xmlSupDoc As XmlDocument
             Dim xmlStoreNode, xmlSupplierNode As XmlNode
 
-            Dim pfname As String()
+            Dim PODateParts As String()
             Dim rdr As StringReader
             Con = Helper.GetConnection()
             If Con.State <> ConnectionState.Open Then Con.Open()
@@ -166,80 +166,80 @@ Public Class LorvoLin
                 ' The brand name gets a trailing comma only when Address1 follows it.
                 ' Otherwise it stands alone on its line.
                 If SBrandName <> "" And xmlStoreNode.Attributes("Address1").Value <> "" Then
-                    sbStrAdd1.Append(SBrandName & "," & vbNewLine)
-                    sbStrAdd11.Append(SBrandName & ",")
+                    sbStoreAddress.Append(SBrandName & "," & vbNewLine)
+                    sbStoreAddressLine.Append(SBrandName & ",")
                 Else
-                    sbStrAdd1.Append(SBrandName & vbNewLine)
-                    sbStrAdd11.Append(SBrandName)
+                    sbStoreAddress.Append(SBrandName & vbNewLine)
+                    sbStoreAddressLine.Append(SBrandName)
                 End If
 
                 ' Address1 always ends with a comma when present, whether or not Address2
                 ' follows.
                 If xmlStoreNode.Attributes("Address1").Value <> "" And xmlStoreNode.Attributes("Address2").Value <> "" Then
-                    sbStrAdd1.Append(xmlStoreNode.Attributes("Address1").Value & "," & vbNewLine)
-                    sbStrAdd11.Append(xmlStoreNode.Attributes("Address1").Value & ",")
+                    sbStoreAddress.Append(xmlStoreNode.Attributes("Address1").Value & "," & vbNewLine)
+                    sbStoreAddressLine.Append(xmlStoreNode.Attributes("Address1").Value & ",")
                 Else
                     If xmlStoreNode.Attributes("Address1").Value <> "" And xmlStoreNode.Attributes("Address2").Value = "" Then
-                        sbStrAdd1.Append(xmlStoreNode.Attributes("Address1").Value & "," & vbNewLine)
-                        sbStrAdd11.Append(xmlStoreNode.Attributes("Address1").Value & ",")
+                        sbStoreAddress.Append(xmlStoreNode.Attributes("Address1").Value & "," & vbNewLine)
+                        sbStoreAddressLine.Append(xmlStoreNode.Attributes("Address1").Value & ",")
                     End If
                     If xmlStoreNode.Attributes("Address1").Value = "" And xmlStoreNode.Attributes("Address2").Value <> "" Then
-                        sbStrAdd1.Append(xmlStoreNode.Attributes("Address1").Value & vbNewLine)
-                        sbStrAdd11.Append(xmlStoreNode.Attributes("Address1").Value)
+                        sbStoreAddress.Append(xmlStoreNode.Attributes("Address1").Value & vbNewLine)
+                        sbStoreAddressLine.Append(xmlStoreNode.Attributes("Address1").Value)
                     End If
                 End If
 
                 If xmlStoreNode.Attributes("Address2").Value <> "" And xmlStoreNode.Attributes("Address3").Value <> "" Then
-                    sbStrAdd1.Append(xmlStoreNode.Attributes("Address2").Value & "," & vbNewLine)
-                    sbStrAdd11.Append(xmlStoreNode.Attributes("Address2").Value & ",")
+                    sbStoreAddress.Append(xmlStoreNode.Attributes("Address2").Value & "," & vbNewLine)
+                    sbStoreAddressLine.Append(xmlStoreNode.Attributes("Address2").Value & ",")
                 Else
                     If xmlStoreNode.Attributes("Address2").Value <> "" And xmlStoreNode.Attributes("Address3").Value = "" Then
-                        sbStrAdd1.Append(xmlStoreNode.Attributes("Address2").Value & "," & vbNewLine)
-                        sbStrAdd11.Append(xmlStoreNode.Attributes("Address2").Value & ",")
+                        sbStoreAddress.Append(xmlStoreNode.Attributes("Address2").Value & "," & vbNewLine)
+                        sbStoreAddressLine.Append(xmlStoreNode.Attributes("Address2").Value & ",")
                     End If
                     If xmlStoreNode.Attributes("Address2").Value = "" And xmlStoreNode.Attributes("Address3").Value <> "" Then
-                        sbStrAdd1.Append(xmlStoreNode.Attributes("Address2").Value & vbNewLine)
-                        sbStrAdd11.Append(xmlStoreNode.Attributes("Address2").Value)
+                        sbStoreAddress.Append(xmlStoreNode.Attributes("Address2").Value & vbNewLine)
+                        sbStoreAddressLine.Append(xmlStoreNode.Attributes("Address2").Value)
                     End If
                 End If
 
                 ' Address3 keeps a trailing comma in the multi-line form but not in the
                 ' one-line form.
                 If xmlStoreNode.Attributes("Address3").Value <> "" Then
-                    sbStrAdd1.Append(xmlStoreNode.Attributes("Address3").Value & "," & vbNewLine)
-                    sbStrAdd11.Append(xmlStoreNode.Attributes("Address3").Value)
+                    sbStoreAddress.Append(xmlStoreNode.Attributes("Address3").Value & "," & vbNewLine)
+                    sbStoreAddressLine.Append(xmlStoreNode.Attributes("Address3").Value)
                 End If
 
                 ' A pincode of "0" counts as missing here, just like an empty one, so only the
                 ' city is printed, followed by a comma.
                 If xmlStoreNode.Attributes("CityName").Value <> "" And (xmlStoreNode.Attributes("Pincode").Value <> "" And xmlStoreNode.Attributes("Pincode").Value <> "0") Then
-                    sbStrAdd1.Append(xmlStoreNode.Attributes("CityName").Value & " - " & xmlStoreNode.Attributes("Pincode").Value & vbNewLine)
-                    sbStrAdd11.Append(xmlStoreNode.Attributes("CityName").Value & " - " & xmlStoreNode.Attributes("Pincode").Value & ",")
+                    sbStoreAddress.Append(xmlStoreNode.Attributes("CityName").Value & " - " & xmlStoreNode.Attributes("Pincode").Value & vbNewLine)
+                    sbStoreAddressLine.Append(xmlStoreNode.Attributes("CityName").Value & " - " & xmlStoreNode.Attributes("Pincode").Value & ",")
                 Else
                     If xmlStoreNode.Attributes("CityName").Value <> "" And (xmlStoreNode.Attributes("Pincode").Value = "" Or xmlStoreNode.Attributes("Pincode").Value = "0") Then
-                        sbStrAdd1.Append(xmlStoreNode.Attributes("CityName").Value & "," & vbNewLine)
-                        sbStrAdd11.Append(xmlStoreNode.Attributes("CityName").Value & ",")
+                        sbStoreAddress.Append(xmlStoreNode.Attributes("CityName").Value & "," & vbNewLine)
+                        sbStoreAddressLine.Append(xmlStoreNode.Attributes("CityName").Value & ",")
                     End If
                     If xmlStoreNode.Attributes("CityName").Value = "" And (xmlStoreNode.Attributes("Pincode").Value <> "" And xmlStoreNode.Attributes("Pincode").Value <> "0") Then
-                        sbStrAdd1.Append(xmlStoreNode.Attributes("Pincode").Value & "," & vbNewLine)
-                        sbStrAdd11.Append(xmlStoreNode.Attributes("Pincode").Value & ",")
+                        sbStoreAddress.Append(xmlStoreNode.Attributes("Pincode").Value & "," & vbNewLine)
+                        sbStoreAddressLine.Append(xmlStoreNode.Attributes("Pincode").Value & ",")
                     End If
                 End If
 
                 ' The landline is preferred, and the mobile number is used only when the
                 ' landline is empty.
                 If xmlStoreNode.Attributes("LandLine").Value <> "" Then
-                    sbStrAdd1.Append("Phone No : " & xmlStoreNode.Attributes("LandLine").Value & vbNewLine)
-                    sbStrAdd11.Append("Phone No : " & xmlStoreNode.Attributes("LandLine").Value)
+                    sbStoreAddress.Append("Phone No : " & xmlStoreNode.Attributes("LandLine").Value & vbNewLine)
+                    sbStoreAddressLine.Append("Phone No : " & xmlStoreNode.Attributes("LandLine").Value)
                 Else
                     If xmlStoreNode.Attributes("Mobile").Value <> "" Then
-                        sbStrAdd1.Append("Phone No : " & xmlStoreNode.Attributes("Mobile").Value & vbNewLine)
-                        sbStrAdd11.Append("Phone No : " & xmlStoreNode.Attributes("Mobile").Value)
+                        sbStoreAddress.Append("Phone No : " & xmlStoreNode.Attributes("Mobile").Value & vbNewLine)
+                        sbStoreAddressLine.Append("Phone No : " & xmlStoreNode.Attributes("Mobile").Value)
                     End If
                 End If
 
-                RPO4LorvoLin.lblStoreAddress.Text = sbStrAdd11.ToString
-                RPO4LorvoLin.CellStoreAdd.Text = sbStrAdd1.ToString
+                RPO4LorvoLin.lblStoreAddress.Text = sbStoreAddressLine.ToString
+                RPO4LorvoLin.CellStoreAdd.Text = sbStoreAddress.ToString
 
                 ' When the TIN or CST number is empty, the cell keeps the text it already has
                 ' in the report layout.
@@ -318,13 +318,13 @@ Public Class LorvoLin
                     End If
                 End If
 
-                Dim DateString As DateTime
+                Dim HeaderPODate As DateTime
                 ' A validity of 0 days skips the computed date. Otherwise the days are added
                 ' to the header PODate. For example, "30" gives the PO date plus 30 days,
                 ' printed as dd/MM/yyyy. CDbl also accepts fractions, so "1.5" adds 36 hours.
                 If CDbl(xmlSupplierNode.Attributes("POValidityDays").Value) <> 0 Then
-                    DateString = CDate(Helper.DateFormat(CStr(dsPOInfo.Tables(0).Rows(0).Item("PODate"))))
-                    PoValidityDate = CStr(DateString.AddDays(CDbl(xmlSupplierNode.Attributes("POValidityDays").Value)))
+                    HeaderPODate = CDate(Helper.DateFormat(CStr(dsPOInfo.Tables(0).Rows(0).Item("PODate"))))
+                    PoValidityDate = CStr(HeaderPODate.AddDays(CDbl(xmlSupplierNode.Attributes("POValidityDays").Value)))
                     RPO4LorvoLin.CellPOValid.Text = Format(CDate(PoValidityDate), "dd/MM/yyyy")
                 End If
 
@@ -362,9 +362,9 @@ Public Class LorvoLin
 
 
                 RowCount = dsPODetails.Tables(0).Rows.Count
-                ReminRows = RowCount Mod 28
-                pfname = PODate.Split("-"c)
-                PODate = pfname(2) & "/" & pfname(1) & "/" & pfname(0)
+                RemainingRows = RowCount Mod 28
+                PODateParts = PODate.Split("-"c)
+                PODate = PODateParts(2) & "/" & PODateParts(1) & "/" & PODateParts(0)
 
                 RPO4LorvoLin.CellPONumber.Text = xmlStoreNode.Attributes("StoreName").Value & "/" & PONoSeriesNo
                 RPO4LorvoLin.CellPoDate.Text = CStr(dsPOInfo.Tables(0).Rows(0).Item("PoDateNew"))
