@@ -52,8 +52,6 @@ Public Class LorvoLin
         Dim SBrandName As String = ""
         Dim SupplierName, PODetails As String
 
-        Dim CData As Double = 0
-
         Dim StoreDetails, SupplierDetails, POHeader As String
 
         Dim dsPOInfo, dsPODetails As DataSet
@@ -66,7 +64,7 @@ Public Class LorvoLin
         Dim sbToSupp As StringBuilder = New StringBuilder
         Dim ListOfParameter As Hashtable
         Dim RowCount, RemainingRows As Integer
-        Dim PODate, PONoSeriesNo, PoValidityDate As String
+        Dim PODate, PONoSeriesNo As String
         Try
 
             Dim RPO4LorvoLin As RPO4LorvoLin
@@ -324,8 +322,7 @@ Public Class LorvoLin
                 ' printed as dd/MM/yyyy. CDbl also accepts fractions, so "1.5" adds 36 hours.
                 If CDbl(xmlSupplierNode.Attributes("POValidityDays").Value) <> 0 Then
                     HeaderPODate = CDate(Helper.DateFormat(CStr(dsPOInfo.Tables(0).Rows(0).Item("PODate"))))
-                    PoValidityDate = CStr(HeaderPODate.AddDays(CDbl(xmlSupplierNode.Attributes("POValidityDays").Value)))
-                    RPO4LorvoLin.CellPOValid.Text = Format(CDate(PoValidityDate), "dd/MM/yyyy")
+                    RPO4LorvoLin.CellPOValid.Text = Format(HeaderPODate.AddDays(CDbl(xmlSupplierNode.Attributes("POValidityDays").Value)), "dd/MM/yyyy")
                 End If
 
                 'Displaying TIN and SLST numbers for suppliers
@@ -402,8 +399,6 @@ Public Class LorvoLin
 
                 RPO4LorvoLin.CelllPONumberAnddate.Text = xmlStoreNode.Attributes("StoreName").Value & "/" & PONoSeriesNo
                 RPO4LorvoLin.CellpoDateNew.Text = CStr(dsPOInfo.Tables(0).Rows(0).Item("PoDateNew"))
-
-                Dim SPCode As String = ""
 
                 RPO4LorvoLin.cellSBrandName.Text = "Invoice to be raised on " & SBrandName
                 Result = RPO4LorvoLin
